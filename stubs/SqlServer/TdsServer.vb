@@ -68,8 +68,8 @@ Friend Class TdsSession
     Private ReadOnly mStream As Stream
     Private ReadOnly mDb As SqliteConnection
     Private ReadOnly mOptions As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-    Private mOut As New MemoryStream
-    Private mW As New BinaryWriter(mOut, Encoding.Unicode)
+    Private ReadOnly mOut As New MemoryStream
+    Private ReadOnly mW As New BinaryWriter(mOut, Encoding.Unicode)
     Private mTransactions As Long
 
     Public Sub New(stream As Stream, db As SqliteConnection)
@@ -123,11 +123,11 @@ Friend Class TdsSession
     End Function
 
     Private Sub ReadExactly(buffer As Byte())
-        Dim done As Integer = 0
-        While done < buffer.Length
-            Dim n As Integer = mStream.Read(buffer, done, buffer.Length - done)
+        Dim filled As Integer = 0
+        While filled < buffer.Length
+            Dim n As Integer = mStream.Read(buffer, filled, buffer.Length - filled)
             If n = 0 Then Throw New IOException("connection closed")
-            done += n
+            filled += n
         End While
     End Sub
 
