@@ -12,6 +12,7 @@ Public Class SQLClass2Tests
         Assert.Equal("TX", tx.Tables(0).Rows(0)(0))
         Dim named As DataSet = mSql.GetDataSet2("select * from state where code='TX'")
         Assert.Equal(44L, named.Tables("state").Rows(0)("id"))
+        Assert.Equal(51, mSql.GetDataSet2("select code as fromCode from state").Tables("state").Rows.Count)
     End Sub
 
     <Fact>
@@ -49,13 +50,15 @@ Public Class SQLClass2Tests
     End Sub
 
     <Fact>
-    Public Sub GetDataTableErrorsListsErrorsOfIdColumns()
+    Public Sub GetDataTableErrorsListsColumnAndRowErrors()
         Dim states As DataTable = mSql.GetDataSet("select id,code from state").Tables(0)
         states.Rows(0).SetColumnError("id", "duplicate id")
         states.Rows(0).SetColumnError("code", "too long")
         Dim errors As String = mSql.GetDataTableErrors(states)
         Assert.Contains("id..duplicate id", errors)
-        Assert.DoesNotContain("too long", errors)
+        Assert.Contains("code..too long", errors)
+        states.Rows(1).RowError = "row rejected"
+        Assert.Contains("row rejected", mSql.GetDataTableErrors(states))
     End Sub
 
     <Fact>

@@ -548,13 +548,13 @@ Public Class SQLClass
         For i = 0 To wDataRows.GetUpperBound(0)
             For Each wDataCol In aDT.Columns
                 wInStr = InStr(wDataCol.ColumnName, "id")
-                If wInStr > 0 Then
+                If wInStr > 0 OrElse wDataRows(i).GetColumnError(wDataCol) <> "" Then
                     wErrorStr += wDataCol.ColumnName + ".." + wDataRows(i).GetColumnError(wDataCol) _
                             + vbNewLine
                 End If
 
             Next
-            wErrorStr += vbNewLine + "****************************************"
+            wErrorStr += wDataRows(i).RowError + vbNewLine + "****************************************"
         Next
         Return wErrorStr
     End Function

@@ -75,8 +75,7 @@ Public Class SQLClass2
         Dim wCB As New SqlCommandBuilder(wDA)
 
         Dim wDS As New DataSet
-        Dim wFromLoc As Integer = sql.ToLower.IndexOf("from") + 5
-        Dim wBuff As String = sql.Substring(wFromLoc, sql.IndexOf(" ", wFromLoc) - wFromLoc)
+        Dim wBuff As String = Text.RegularExpressions.Regex.Match(sql, "(?i)\bfrom\s+(\S+)").Groups(1).Value
 
         wDA.Fill(wDS, wBuff)
 
@@ -194,13 +193,13 @@ Public Class SQLClass2
         For i = 0 To wDataRows.GetUpperBound(0)
             For Each wDataCol In aDT.Columns
                 wInStr = InStr(wDataCol.ColumnName, "id")
-                If wInStr > 0 Then
+                If wInStr > 0 OrElse wDataRows(i).GetColumnError(wDataCol) <> "" Then
                     wErrorStr += wDataCol.ColumnName + ".." + wDataRows(i).GetColumnError(wDataCol) _
                             + vbNewLine
                 End If
 
             Next
-            wErrorStr += vbNewLine + "****************************************"
+            wErrorStr += wDataRows(i).RowError + vbNewLine + "****************************************"
         Next
         Return wErrorStr
     End Function
