@@ -46,7 +46,7 @@ Public Class Registration
                                    ByRef aMessage As String) As Long
 
 
-        Const wEM_CONNECTED As Integer = 1
+        Const wNOT_CONNECTED As Integer = 1
         Const wPREV_REGISTERED As Integer = 2
         Const wREGISTER_CLIENT As Integer = 3
         Const wREGISTRATION_CANCELLED As Integer = 4
@@ -57,7 +57,7 @@ Public Class Registration
         If Not oReg.CheckForInternetConnection(aConnStr) Then
             'No internet connection
             aMessage = "No Internet Connection..Try registration when connected to the internet"
-            Return wEM_CONNECTED
+            Return wNOT_CONNECTED
 
         End If
 
@@ -66,9 +66,9 @@ Public Class Registration
             Return wPREV_REGISTERED
         End If
 
-        Dim wRetStr As Boolean = False
-        wRetStr = CBool(oReg.RegisterClient(aConnStr, aComputerCode, aApplId, aStateDS))
-        If wRetStr Then
+        Dim wRegistered As Boolean = False
+        wRegistered = CBool(oReg.RegisterClient(aConnStr, aComputerCode, aApplId, aStateDS))
+        If wRegistered Then
             aMessage = "Successfully Registered"
             Return wREGISTER_CLIENT
         Else
@@ -90,7 +90,6 @@ Public Class Registration
 
 
         Dim oRegForm As New frmRegistrationNew
-        Dim wRet As String = Nothing
         Try
             oRegForm.parmStateDS = aStateDS
             oRegForm.ShowDialog()
@@ -104,8 +103,8 @@ Public Class Registration
         If oRegForm.parmRegisteredSuccessfully Then
             'Yes
             'Update Registration DB with the registration info obtained from frmRegistration form
-            Dim wRetStr As Boolean = False
-            wRetStr = UpdateRegistrationDB(aConnStr, _
+            Dim wUpdated As Boolean = False
+            wUpdated = UpdateRegistrationDB(aConnStr, _
                                           aComputerCode, _
                                           oRegForm.parmFirstName, _
                                           oRegForm.parmLastName, _
@@ -114,7 +113,7 @@ Public Class Registration
                                           oRegForm.parmEmail, _
                                           aApplId)
 
-            If wRetStr Then
+            If wUpdated Then
                 Return True
             Else
                 Return False
@@ -138,8 +137,7 @@ Public Class Registration
 
         Dim wRegDS As DataSet
         Dim wRet As Boolean
-        Dim wSQL As String = "select * from Registrations where applId=" _
-                            & "@applId" & " AND computerCode=" & "@computerCode"
+        Dim wSQL As String = "select * from Registrations where applId=@applId AND computerCode=@computerCode"
 
         Dim oSqlClass As New SQLClass2
         wRegDS = Nothing
@@ -370,7 +368,7 @@ Public Class Registration
         Dim oSqlClass2 As New SQLClass2
         Dim oReg As New Registration
         Dim wNbrRecs As Integer
-        wWhere = "applId=" & "@applId" & " AND computerCode=" & "@computerCode"
+        wWhere = "applId=@applId AND computerCode=@computerCode"
         Dim wMsg As String = Nothing
         Dim wErrMsg As String
 
@@ -425,7 +423,7 @@ Public Class Registration
         End If
 
         'Yes
-        wSQL = "update Registrations set email=" & "@email" & " where " & wWhere
+        wSQL = "update Registrations set email=@email where " & wWhere
         Try
             oSqlClass2.ExecuteNonQueryReturnNbrRecords(wSQL, _
                                                        New SqlParameter() {NewParm("@email", oChangeEmailForm.parmNewEmailAddr), _

@@ -75,9 +75,9 @@ Public Class SQLClass2
         Dim wCB As New SqlCommandBuilder(wDA)
 
         Dim wDS As New DataSet
-        Dim wBuff As String = Text.RegularExpressions.Regex.Match(sql, "(?i)\bfrom\s+(\S+)").Groups(1).Value
+        Dim wTableName As String = Text.RegularExpressions.Regex.Match(sql, "(?i)\bfrom\s+(\S+)").Groups(1).Value
 
-        wDA.Fill(wDS, wBuff)
+        wDA.Fill(wDS, wTableName)
 
         wConn.Close()
         wConn = Nothing
